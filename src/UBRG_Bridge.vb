@@ -796,19 +796,19 @@ Public Class UBRG_Bridge
         IcWriteCmdData(HeaderCode.IC_CMD_AND_SINGLE_DATA_WRITE_4BYTE, cmd, data)
     End Sub
     Public Sub IcCmdAndSequenceDataWrite1Byte(cmd As Byte, length As Integer, ByRef rawdata() As Byte)
-        IcWriteCmdSequenceData(HeaderCode.IAP_CMD_AND_SEQUENCE_DATA_WRITE_1BYTE, cmd, length, rawdata)
+        IcWriteCmdSequenceData(HeaderCode.IC_CMD_AND_SEQUENCE_DATA_WRITE_1BYTE, cmd, length, rawdata)
     End Sub
     Public Sub IcCmdAndSequenceDataWrite2Byte(cmd As Byte, length As Integer, ByRef rawdata() As Byte)
-        IcWriteCmdSequenceData(HeaderCode.IAP_CMD_AND_SEQUENCE_DATA_WRITE_2BYTE, cmd, length, rawdata)
+        IcWriteCmdSequenceData(HeaderCode.IC_CMD_AND_SEQUENCE_DATA_WRITE_2BYTE, cmd, length, rawdata)
     End Sub
     Public Sub IcCmdAndSequenceDataWrite3Byte(cmd As Byte, length As Integer, ByRef rawdata() As Byte)
-        IcWriteCmdSequenceData(HeaderCode.IAP_CMD_AND_SEQUENCE_DATA_WRITE_3BYTE, cmd, length, rawdata)
+        IcWriteCmdSequenceData(HeaderCode.IC_CMD_AND_SEQUENCE_DATA_WRITE_3BYTE, cmd, length, rawdata)
     End Sub
     Public Sub IcCmdAndSequenceDataWrite4Byte(cmd As Byte, length As Integer, ByRef rawdata() As Byte)
-        IcWriteCmdSequenceData(HeaderCode.IAP_CMD_AND_SEQUENCE_DATA_WRITE_4BYTE, cmd, length, rawdata)
+        IcWriteCmdSequenceData(HeaderCode.IC_CMD_AND_SEQUENCE_DATA_WRITE_4BYTE, cmd, length, rawdata)
     End Sub
     Public Sub IcCmdAndSequenceDataWriteNbyte(cmd As Byte, length As Integer, ByRef rawdata() As Byte)
-        IcWriteCmdSequenceData(HeaderCode.IAP_CMD_AND_SEQUENCE_DATA_WRITE_1BYTE, cmd, length, rawdata)
+        IcWriteCmdSequenceData(HeaderCode.IC_CMD_AND_SEQUENCE_DATA_WRITE_1BYTE, cmd, length, rawdata)
     End Sub
 
     ''' <summary>
