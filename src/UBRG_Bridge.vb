@@ -171,8 +171,8 @@ Public Class UBRG_Bridge
 
 #Region "Public Inital Class (The First Thing You Should Do In Your Code Is USE THIS"
     ''' <summary>
-    ''' Status comes back True whenever SI_GetNumDevices succeeds, even if it reports no boards, and
-    ''' deviceNo then stays 0. Only the first board is taken, because the loop exits after one pass.
+    ''' Status comes back True only when SI_GetNumDevices succeeds and reports a board. Only the
+    ''' first board is taken, because the loop exits after one pass.
     ''' </summary>
     Public Sub New(ByRef Status As Boolean)
         Dim lNumDevices As Integer
@@ -194,7 +194,7 @@ Public Class UBRG_Bridge
             ' Read and write timeouts of 10000 ms each.
             boUsbClockRet = SI_SetTimeouts(10000, 10000)
 
-            boXpressBoardIsPresent = 1
+            boXpressBoardIsPresent = lNumDevices > 0
         Else
             boXpressBoardIsPresent = 0
         End If
@@ -234,8 +234,8 @@ Public Class UBRG_Bridge
         buffer(0) = &HFF
         buffer(1) = cmd
         buffer(2) = 0
-        If value.Length > 6 Then
-            For i As Integer = 0 To 5
+        If value.Length > 5 Then
+            For i As Integer = 0 To 4
                 buffer(i + 3) = value(i)
             Next
 
@@ -275,8 +275,8 @@ Public Class UBRG_Bridge
         numOfBytesWrited = 0
         buffer(0) = header
         buffer(1) = cmd
-        If data.Length > 6 Then
-            For i As Integer = 0 To 5
+        If data.Length > nBuffer - 3 Then
+            For i As Integer = 0 To nBuffer - 4
                 buffer(i + 3) = data(i)
             Next
 
@@ -678,7 +678,7 @@ Public Class UBRG_Bridge
     ''' Same header as IcWriteCmdSequenceData with a 24-bit length, but no payload follows. The
     ''' reply is read into an RdBufSize-byte array.
     ''' </summary>
-    Public Function IcReadCommandSequenceData(header As HeaderCode, cmd As Byte, ByRef length As Integer, RdBufSize As Byte) As Byte()
+    Public Function IcReadCommandSequenceData(header As HeaderCode, cmd As Byte, ByRef length As Integer, RdBufSize As Integer) As Byte()
         Dim cnt As Integer
         '1 cmd + 2 Addr + 1 Value 
 
@@ -955,8 +955,7 @@ Public Class UBRG_Bridge
         Return IcReadCommandData(HeaderCode.IAP_CMD_AND_SINGLE_DATA_READ_4BYTE, cmd, New Byte() {0}, 4)
     End Function
     Public Function IapCMDandSequenceDataRead1Byte(cmd As Byte, length As Integer) As Byte()
-        ' length doubles as the reply size and is converted to Byte, so it must lie in 1 to 255.
-        ' Larger values overflow that conversion, and 0 leaves an empty array.
+        ' length doubles as the reply size, so it must be at least 1, since 0 leaves an empty array.
         Return IcReadCommandSequenceData(HeaderCode.IAP_CMD_AND_SEQUENCE_DATA_READ_1BYTE, cmd, length, length)
     End Function
     Public Function IapCMDandSequenceDataRead2Byte(cmd As Byte, length As Integer) As Byte()
