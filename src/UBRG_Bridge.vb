@@ -880,8 +880,7 @@ Public Class UBRG_Bridge
                 Return UBRGRead(HeaderCode.M8051_UBRG_COMMAND, UBRGCMD.READ_UBRG_CONTROL_REGISTER_C51, txdbuf, 2)
             Case BRIGDETYPE.RISC1
                 Dim txdbuf() As Byte = New Byte() {0}
-                ' &HFF and &H702 equal COMMON_UBRG_CMD and READ_UBRG_CONTROL_REGISTER_RISC1.
-                Return UBRGReadRISC1(&HFF, &H702, txdbuf, 1)
+                Return UBRGReadRISC1(HeaderCode.COMMON_UBRG_CMD, UBRGCMD.READ_UBRG_CONTROL_REGISTER_RISC1, txdbuf, 1)
             Case Else
                 Dim bt() As Byte = New Byte() {0}
                 Return bt
@@ -895,8 +894,8 @@ Public Class UBRG_Bridge
                 ' RISC1 takes only data(1), so data needs at least two elements. The C51 path
                 ' sends data from index 0.
                 Dim txdbuf() As Byte = New Byte() {data(1)}
-                ' &H704 equals WRITE_UBRG_CONTROL_REGISTER_RISC1. This path reads no reply.
-                UBRGWriteRISC1(&HFF, &H704, txdbuf)
+                ' This path reads no reply.
+                UBRGWriteRISC1(HeaderCode.COMMON_UBRG_CMD, UBRGCMD.WRITE_UBRG_CONTROL_REGISTER_RISC1, txdbuf)
             Case Else
                 'Do Nothing
         End Select
@@ -1005,8 +1004,8 @@ Public Class UBRG_Bridge
                 Return UBRGRead(HeaderCode.M8051_UBRG_COMMAND, UBRGCMD.GET_POWER_PIN_VOLTAGE, txdbuf, 2)
             Case BRIGDETYPE.RISC1
                 Dim txdbuf() As Byte = New Byte() {0}
-                ' &H703 equals GET_POWER_PIN_VOLTAGE_RISC1. Both branches read two bytes.
-                Return UBRGReadRISC1(&HFF, &H703, txdbuf, 2)
+                ' Both branches read two bytes.
+                Return UBRGReadRISC1(HeaderCode.COMMON_UBRG_CMD, UBRGCMD.GET_POWER_PIN_VOLTAGE_RISC1, txdbuf, 2)
             Case Else
                 Dim bt() As Byte = New Byte() {0}
                 Return bt
