@@ -882,8 +882,7 @@ Public Class UBRG_Bridge
                 Dim txdbuf() As Byte = New Byte() {0}
                 Return UBRGReadRISC1(HeaderCode.COMMON_UBRG_CMD, UBRGCMD.READ_UBRG_CONTROL_REGISTER_RISC1, txdbuf, 1)
             Case Else
-                Dim bt() As Byte = New Byte() {0}
-                Return bt
+                Return New Byte() {0}
         End Select
     End Function
     Public Sub WriteUBRGCtrlReg(ByRef data() As Byte)
@@ -922,8 +921,7 @@ Public Class UBRG_Bridge
             Case BRIGDETYPE.RISC1
                 Return UBRGReadRISC1(HeaderCode.COMMON_UBRG_CMD, UBRGCMD.LDO_SETTING_RISC1, data, 2)
             Case Else
-                Dim bt() As Byte = New Byte() {0}
-                Return bt
+                Return New Byte() {0}
         End Select
     End Function
     Public Sub ChangeSwI2cSlaveAddress(ByRef data() As Byte)
@@ -1007,8 +1005,7 @@ Public Class UBRG_Bridge
                 ' Both branches read two bytes.
                 Return UBRGReadRISC1(HeaderCode.COMMON_UBRG_CMD, UBRGCMD.GET_POWER_PIN_VOLTAGE_RISC1, txdbuf, 2)
             Case Else
-                Dim bt() As Byte = New Byte() {0}
-                Return bt
+                Return New Byte() {0}
         End Select
     End Function
 #End Region
