@@ -179,7 +179,7 @@ Public Class UBRG_Bridge
         Dim boXpressBoardIsPresent As Boolean
         Dim boUsbClockRet As Boolean
         Dim txdbuf() As Byte = New Byte(256) {}
-        boXpressBoardIsPresent = 1
+        boXpressBoardIsPresent = True
         Status = SI_GetNumDevices(lNumDevices)
         ' Status is Boolean, so a zero (success) return is stored as False, which compares equal
         ' to 0.
@@ -196,10 +196,9 @@ Public Class UBRG_Bridge
 
             boXpressBoardIsPresent = lNumDevices > 0
         Else
-            boXpressBoardIsPresent = 0
+            boXpressBoardIsPresent = False
         End If
 
-        ' The 1 or 0 in boXpressBoardIsPresent becomes True or False here.
         Status = boXpressBoardIsPresent
         ' OpenFileFlag is the only structure field this class sets.
         iapFileFormat.OpenFileFlag = False
